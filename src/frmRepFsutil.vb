@@ -253,7 +253,7 @@ Public Class frmRepFsutil
 
     Private Sub TxtFolderSerch_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TxtFolderSerch.DragDrop
         Dim objFile() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
-        Dim typeInf As FileAttributes = File.GetAttributes("C:\") 'ファイル属性を記録する領域を確保
+        Dim typeInf As FileAttributes = FileAttributes.Normal 'ファイル属性を記録する領域を確保
         Dim strMsg As String = "ファイルは追加できません."
         Dim intFlg As Integer = 0
 
@@ -294,7 +294,7 @@ Public Class frmRepFsutil
 
     Private Sub TxtFolderPut_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TxtFolderPut.DragDrop
         Dim objFile() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
-        Dim typeInf As FileAttributes = File.GetAttributes("C:\") 'ファイル属性を記録する領域を確保
+        Dim typeInf As FileAttributes = FileAttributes.Normal 'ファイル属性を記録する領域を確保
         Dim strMsg As String = "ファイルは追加できません."
         Dim intFlg As Integer = 0
 
