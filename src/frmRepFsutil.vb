@@ -1490,7 +1490,16 @@ Public Class frmRepFsutil
             ' is saved even after an error. DisplayAlerts False keeps SaveAs from prompting.
             If bolOpen = True Then
                 app.Calculation = Excel.XlCalculation.xlCalculationAutomatic
-                app.ActiveWorkbook.SaveAs(strFileExcel)
+                Try
+                    app.ActiveWorkbook.SaveAs(strFileExcel)
+                Catch ex As Exception
+                    RtnVal = basComm.eRetCode.failed
+                    strMsg = "PutExcel.で処理エラーがありました."
+                    strMsg = strMsg & vbCrLf & " " & ex.Message
+                    strMsg = strMsg & vbCrLf & "のエラーがありました."
+
+                    MessageBox.Show(Me, strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                End Try
                 app.ActiveWorkbook.Close()
                 bolOpen = False
             End If

@@ -25,6 +25,9 @@ Public Class ExcelTests
         form.TxtFolderSerch.Text = dir
         Act(AddressOf form.CmdAnalyze.PerformClick)
 
+        Directory.CreateDirectory(Path.Combine(out, "busy.xlsx"))
+        Assert.StartsWith("PutExcel.で処理エラー", Export(form, "busy", out).Single())
+        Assert.True(form.CmdExcel.Enabled)
         Assert.Equal({"Excel.を開きます."}, Export(form, "rep", out))
         Assert.Equal(Path.Combine(out, "rep.xlsx"), Opened())
         Act(AddressOf form.Close)
