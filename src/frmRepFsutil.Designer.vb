@@ -39,7 +39,7 @@ Partial Class frmRepFsutil
         Me.CmdDeskTop = New System.Windows.Forms.Button()
         Me.CmdRefPut = New System.Windows.Forms.Button()
         Me.TxtFolderPut = New System.Windows.Forms.TextBox()
-        Me.lblPutFolderPut = New System.Windows.Forms.Label()
+        Me.lblFolderPut = New System.Windows.Forms.Label()
         Me.TxtFileExcel = New System.Windows.Forms.TextBox()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.objToolTip = New System.Windows.Forms.ToolTip(Me.components)
@@ -199,16 +199,16 @@ Partial Class frmRepFsutil
         Me.TxtFolderPut.TabStop = False
         Me.objToolTip.SetToolTip(Me.TxtFolderPut, "ドラッグ&ドロップでフォルダを設定")
         '
-        'lblPutFolderPut
+        'lblFolderPut
         '
-        Me.lblPutFolderPut.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.lblPutFolderPut.Location = New System.Drawing.Point(8, 102)
-        Me.lblPutFolderPut.Name = "lblPutFolderPut"
-        Me.lblPutFolderPut.Size = New System.Drawing.Size(82, 19)
-        Me.lblPutFolderPut.TabIndex = 113
-        Me.lblPutFolderPut.Text = "出力フォルダ"
-        Me.lblPutFolderPut.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
-        Me.objToolTip.SetToolTip(Me.lblPutFolderPut, "クリックで出力フォルダを開く")
+        Me.lblFolderPut.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.lblFolderPut.Location = New System.Drawing.Point(8, 102)
+        Me.lblFolderPut.Name = "lblFolderPut"
+        Me.lblFolderPut.Size = New System.Drawing.Size(82, 19)
+        Me.lblFolderPut.TabIndex = 113
+        Me.lblFolderPut.Text = "出力フォルダ"
+        Me.lblFolderPut.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.objToolTip.SetToolTip(Me.lblFolderPut, "クリックで出力フォルダを開く")
         '
         'TxtFileExcel
         '
@@ -257,7 +257,7 @@ Partial Class frmRepFsutil
         Me.Controls.Add(Me.CmdDeskTop)
         Me.Controls.Add(Me.CmdRefPut)
         Me.Controls.Add(Me.TxtFolderPut)
-        Me.Controls.Add(Me.lblPutFolderPut)
+        Me.Controls.Add(Me.lblFolderPut)
         Me.Controls.Add(Me.TxtFileExcel)
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.Label2)
@@ -301,7 +301,7 @@ Partial Class frmRepFsutil
     Friend WithEvents CmdDeskTop As System.Windows.Forms.Button
     Friend WithEvents CmdRefPut As System.Windows.Forms.Button
     Friend WithEvents TxtFolderPut As System.Windows.Forms.TextBox
-    Friend WithEvents lblPutFolderPut As System.Windows.Forms.Label
+    Friend WithEvents lblFolderPut As System.Windows.Forms.Label
     Friend WithEvents TxtFileExcel As System.Windows.Forms.TextBox
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents objToolTip As System.Windows.Forms.ToolTip

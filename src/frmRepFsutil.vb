@@ -244,7 +244,7 @@ Public Class frmRepFsutil
 
     End Sub
 
-    Private Sub lblPutFolderPut_Click(sender As System.Object, e As System.EventArgs) Handles lblPutFolderPut.Click
+    Private Sub lblFolderPut_Click(sender As System.Object, e As System.EventArgs) Handles lblFolderPut.Click
         If TxtFolderPut.Text.Length = 0 Then Exit Sub
 
         Call basFile.pOpenExplorer(TxtFolderPut.Text)

@@ -114,7 +114,7 @@ Public Class SettingsTests
 
         File.Delete(Path.Combine(Home, "bin", "xdg-open"))
         form.TxtFolderPut.Text = Folder("out")
-        Assert.StartsWith(Path.Combine(Home, "out") & vbCrLf & "を開けませんでした.", Click(form.lblPutFolderPut).Single())
+        Assert.StartsWith(Path.Combine(Home, "out") & vbCrLf & "を開けませんでした.", Click(form.lblFolderPut).Single())
         Assert.True(form.Visible)
         Act(AddressOf form.Close)
     End Sub
