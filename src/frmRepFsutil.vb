@@ -27,7 +27,7 @@ Public Class frmRepFsutil
     ''' word, and the free and total lines must begin with their keys. Changing one side alone stops
     ''' drives from being imported.
     ''' </summary>
-    Private Const mMSG_KEY_NANE As String = "SERVER_NAME"
+    Private Const mMSG_KEY_NAME As String = "SERVER_NAME"
     Private Const mMSG_KEY_DRIVE_MARK As String = "・"
     Private Const mMSG_KEY_DRIVE As String = "ドライブ"
     Private Const mMSG_KEY_FREE As String = "空きバイト総数"
@@ -602,7 +602,7 @@ Public Class frmRepFsutil
         Dim infFile As minfFile = New minfFile()
         Dim infDrive() As minfDrive = Nothing
         Dim bolSave As Boolean = False
-        Dim luInsertAutoID As Long = 0
+        Dim lngInsertAutoID As Long = 0
 
         '------------
         'パスの存在
@@ -713,13 +713,13 @@ Public Class frmRepFsutil
                         cmd.Parameters.AddWithValue("?", infFile.strFileFull)
                         sdr = cmd.ExecuteReader()
                         If sdr.HasRows = False Then
-                            luInsertAutoID = -1
+                            lngInsertAutoID = -1
                         Else
                             sdr.Read()
-                            luInsertAutoID = CLng(basComm.pIn2Number(sdr.Item("AUTO_ID")))
+                            lngInsertAutoID = CLng(basComm.pIn2Number(sdr.Item("AUTO_ID")))
                         End If
                         sdr.Close()
-                        If luInsertAutoID = -1 Then
+                        If lngInsertAutoID = -1 Then
                             Continue For
                         End If
 
@@ -736,7 +736,7 @@ Public Class frmRepFsutil
                             strSql = strSql & " ,SpaceNumGB"
                             strSql = strSql & " ,FreeNumGB"
                             strSql = strSql & " ) Values ("
-                            strSql = strSql & "   " & luInsertAutoID.ToString
+                            strSql = strSql & "   " & lngInsertAutoID.ToString
                             strSql = strSql & " ,?"
                             strSql = strSql & " ,?"
                             strSql = strSql & " , " & infDrive(intDriveCnt).lngTotal.ToString
@@ -818,8 +818,8 @@ Public Class frmRepFsutil
                 ' Every colon is removed, not just the separator, then the rest is trimmed:
                 ' "SERVER_NAME : SRV01" gives "SRV01". Lines before this one are ignored, and only
                 ' a file that has it is marked effective.
-                If strBuf.IndexOf(mMSG_KEY_NANE) > -1 Then
-                    strBuf = strBuf.Replace(mMSG_KEY_NANE, "")
+                If strBuf.IndexOf(mMSG_KEY_NAME) > -1 Then
+                    strBuf = strBuf.Replace(mMSG_KEY_NAME, "")
                     strBuf = strBuf.Replace(mMSG_KEY_KUGI, "")
 
                     rFile.strComputerName = strBuf.Trim()
@@ -991,8 +991,8 @@ Public Class frmRepFsutil
         Dim intCol As Integer = 0
         Dim sglColumnWidth As Single = 0
         Dim strHold As String = ""
-        Dim strKeyCDB As String = ""
-        Dim intGekijo As Integer = 0
+        Dim strKeyComputer As String = ""
+        Dim intComputerRowCnt As Integer = 0
 
         pRetVal = basComm.eRetCode.failed
 
@@ -1273,11 +1273,11 @@ Public Class frmRepFsutil
                         intRow = intRow + 1
                     End If
 
-                    strKeyCDB = basComm.pIn2String(sdr.Item("コンピュータ名"), False, "", False)
+                    strKeyComputer = basComm.pIn2String(sdr.Item("コンピュータ名"), False, "", False)
 
                     If strHold.Length = 0 Then
                     Else
-                        If strKeyCDB = strHold Then
+                        If strKeyComputer = strHold Then
                         Else
                             ' A difference row is written only when the computer that just ended
                             ' had two or more rows. It subtracts the row two above from the row
@@ -1286,7 +1286,7 @@ Public Class frmRepFsutil
                             ' either a difference row or a blank one. The label reads latest minus
                             ' previous, which holds only when a computer's rows arrive together
                             ' and oldest first.
-                            If intGekijo > 1 Then
+                            If intComputerRowCnt > 1 Then
                                 ws.Range("A" & intRow.ToString).Value = strHold
                                 ws.Range("C" & intRow.ToString).Value = "増減 (直近 - 前回)"
                                 ' Columns 4 through FieldCount are the drive columns, numbered
@@ -1332,12 +1332,12 @@ Public Class frmRepFsutil
 
                             intRow = intRow + 1
 
-                            intGekijo = 0
+                            intComputerRowCnt = 0
                         End If
                     End If
 
 
-                    intGekijo = intGekijo + 1
+                    intComputerRowCnt = intComputerRowCnt + 1
 
                     '''''''''''''''''''''''''''''''''''''''''
                     '内部データ１行ごと
@@ -1347,14 +1347,14 @@ Public Class frmRepFsutil
                         ws.Cells(intRow, intCol).value = sdr.Item(intFld).ToString
                     Next
 
-                    strHold = strKeyCDB
+                    strHold = strKeyComputer
 
                 Loop
                 ' This repeats the end-of-block step for the last computer, which never sees a
                 ' change of name.
                 intRow = intRow + 1
 
-                If intGekijo > 1 Then
+                If intComputerRowCnt > 1 Then
                     ws.Range("A" & intRow.ToString).Value = strHold
                     ws.Range("C" & intRow.ToString).Value = "増減 (直近 - 前回)"
                     For intCol = 4 To sdr.FieldCount
