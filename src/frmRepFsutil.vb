@@ -1076,7 +1076,7 @@ Public Class frmRepFsutil
             objProgressBar.Minimum = 0
             ' The extra one covers the header row. The row counter reaches count + 1 on the last
             ' record, and a Value above Maximum would throw.
-            objProgressBar.Maximum = CInt(intCntAll + 1)
+            objProgressBar.Maximum = intCntAll + 1
             objProgressBar.Value = 0
             '----------------------------------------------------------------------
             ''''''''   元のデータ
@@ -1113,7 +1113,7 @@ Public Class frmRepFsutil
 
                         For intFld As Integer = 0 To sdr.FieldCount - 1
                             intCol = intFld + 1
-                            ws.Cells(intRow, intCol).value = sdr.GetName(intFld).ToString
+                            ws.Cells(intRow, intCol).value = sdr.GetName(intFld)
 
                         Next
                         intRow = intRow + 1
@@ -1267,7 +1267,7 @@ Public Class frmRepFsutil
 
                         For intFld As Integer = 0 To sdr.FieldCount - 1
                             intCol = intFld + 1
-                            ws.Cells(intRow, intCol).value = sdr.GetName(intFld).ToString
+                            ws.Cells(intRow, intCol).value = sdr.GetName(intFld)
 
                         Next
                         intRow = intRow + 1
@@ -1295,8 +1295,8 @@ Public Class frmRepFsutil
 
                                     strExcelCol2 = basExcel.pGetExcelColNo2ColName(intCol)
                                     ws.Cells(intRow, intCol).Formula = _
-                                       "=+" & strExcelCol2 & CStr(CInt(intRow - 1)) & " - " & _
-                                       strExcelCol2 & CStr(CInt(intRow - 2))
+                                       "=+" & strExcelCol2 & CStr(intRow - 1) & " - " & _
+                                       strExcelCol2 & CStr(intRow - 2)
                                 Next
 
                                 '---------------------------------------------------------------------------
@@ -1361,8 +1361,8 @@ Public Class frmRepFsutil
 
                         strExcelCol2 = basExcel.pGetExcelColNo2ColName(intCol)
                         ws.Cells(intRow, intCol).Formula = _
-                           "=+" & strExcelCol2 & CStr(CInt(intRow - 1)) & " - " & _
-                           strExcelCol2 & CStr(CInt(intRow - 2))
+                           "=+" & strExcelCol2 & CStr(intRow - 1) & " - " & _
+                           strExcelCol2 & CStr(intRow - 2)
 
                     Next
 
