@@ -466,11 +466,8 @@ Public Class frmRepFsutil
         Dim strFile As String
         Dim strBuf As String
         Dim intFind As Integer = 0
-        Dim dbl As Double = 0
         Dim strKomoku As String
         Dim strNaiyou As String = ""
-        Dim dblNaiyou As Double = 0
-        Dim bolNaiyou As Boolean = False
 
         '保存ファイルのパス
         strFile = basFile.pAdd_PathFile(strPath2Data, _
@@ -507,14 +504,6 @@ Public Class frmRepFsutil
                     strKomoku = Mid(strBuf, 1, intFind)
                     '内容
                     strNaiyou = Mid(strBuf, intFind + 1)
-
-                    If UCase(strNaiyou) = "TRUE" Then
-                        bolNaiyou = True
-                    Else
-                        bolNaiyou = False
-                    End If
-
-                    dblNaiyou = basComm.pIn2Number(strNaiyou)      'チェック外しの考慮
 
                     ' Keys are compared with the colon Mid kept. Only the first colon splits, so
                     ' "FOLDER_NAME:C:\logs" gives value "C:\logs". Header lines split as well but
@@ -789,7 +778,6 @@ Public Class frmRepFsutil
         Dim bolOpen As Boolean = False
         Dim strMsg As String = ""
         Dim strBuf As String = ""
-        Dim strFind As String = ""
 
         Dim bolKeyName As Boolean = False
         Dim strTargetKey As String = ""
@@ -972,12 +960,10 @@ Public Class frmRepFsutil
         Dim strFileExcel As String = TxtFileExcel.Text
         Dim bolError As Boolean = False
         Dim strMsg As String = ""
-        Dim strErrMsg As String = ""
         Dim bolOpen As Boolean = False
         Dim bolExcel As Boolean = False
 
         Dim app As Excel.Application = Nothing
-        Dim wb As Excel.Workbook = Nothing
         Dim ws As Excel.Worksheet = Nothing
 
         Dim strSql As String = ""
